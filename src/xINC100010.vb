@@ -270,6 +270,7 @@ Public Class xINC100010
                     ButtonEditOut.Enabled = False
                     CheckEditMove.Enabled = False
                 End If
+                CheckEditMove.Checked = InvertConfigInfo.MoveFile
                 ' This overrides the origin-based setting above, so the output folder follows the
                 ' saved MoveFile value.
                 ButtonEditOut.Enabled = InvertConfigInfo.MoveFile
