@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress.XtraBars and DevExpress.XtraBars.Ribbon (DevExpress, which no registry here
-' serves): a ribbon whose pages are tabs and whose items are buttons raising ItemClick.
+' serves): a ribbon whose pages are tabs and whose items are tool bar buttons raising ItemClick.
 Imports DevExpress.Utils
 
 Namespace DevExpress.XtraBars
@@ -7,7 +7,7 @@ Namespace DevExpress.XtraBars
         Inherits Component
 
         ''' <summary>The control that shows this item, kept showing its Caption.</summary>
-        Friend View As Control
+        Friend View As ToolStripItem
         Private CaptionText As String
         Public Id As Integer
         Public Name As String
@@ -53,7 +53,7 @@ Namespace DevExpress.XtraBars
 End Namespace
 
 Namespace DevExpress.XtraBars.Ribbon
-    ''' <summary>Shows each page as a tab, each group as a box, each item link as a button.</summary>
+    ''' <summary>Shows each page as a tab, each item link as a button; the groups are parted by separators.</summary>
     Public Class RibbonControl
         Inherits TabControl
         Implements ISupportInitialize
@@ -70,19 +70,19 @@ Namespace DevExpress.XtraBars.Ribbon
 
         Public Sub EndInit() Implements ISupportInitialize.EndInit
             For Each page In Pages
-                Dim tab As New TabPage(page.Text)
+                Dim bar As New ToolStrip With {.Dock = DockStyle.Top, .GripStyle = ToolStripGripStyle.Hidden, .ImageScalingSize = New Size(32, 32)}
                 For Each group In page.Groups
-                    Dim box As New GroupBox With {.Text = group.Text, .Dock = DockStyle.Left, .Width = 12 + 80 * group.ItemLinks.Count}
+                    If bar.Items.Count > 0 Then bar.Items.Add(New ToolStripSeparator)
                     For Each item In group.ItemLinks
-                        Dim button As New Button With {.Text = item.Caption, .Bounds = New Rectangle(6 + 80 * box.Controls.Count, 14, 76, Height - 50),
-                                                       .TextImageRelation = TextImageRelation.ImageAboveText}
+                        Dim button As New ToolStripButton(item.Caption) With {.TextImageRelation = TextImageRelation.ImageAboveText}
                         If LargeImages IsNot Nothing AndAlso item.ImageOptions.LargeImageIndex >= 0 Then button.Image = LargeImages.Images(item.ImageOptions.LargeImageIndex)
                         AddHandler button.Click, Sub() item.PerformClick()
                         item.View = button
-                        box.Controls.Add(button)
+                        bar.Items.Add(button)
                     Next
-                    tab.Controls.Add(box)
                 Next
+                Dim tab As New TabPage(page.Text)
+                tab.Controls.Add(bar)
                 TabPages.Add(tab)
             Next
         End Sub

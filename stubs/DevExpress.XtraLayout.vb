@@ -24,7 +24,12 @@ Namespace DevExpress.XtraLayout
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 
+        ''' <summary>The tab order follows the layout: top to bottom, then left to right.</summary>
         Public Sub EndInit() Implements ISupportInitialize.EndInit
+            Dim order = Controls.Cast(Of Control)().OrderBy(Function(c) c.Top).ThenBy(Function(c) c.Left).ToList()
+            For Each control In order
+                control.TabIndex = order.IndexOf(control)
+            Next
         End Sub
 
         Protected Overrides Sub OnPaint(e As PaintEventArgs)

@@ -16,15 +16,15 @@ Namespace LORVAVEX.MINETRA.WinForms
         Public ReadOnly GeneralSmallImageCollection As New ImageCollection
         Public ReadOnly RepositoryItemProgressBar1 As New RepositoryItemProgressBar
         Public ReadOnly FormNameBarStaticItem As New BarStaticItem
-        Private ReadOnly ProgramMessage As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft}
+        Private ReadOnly ProgramMessage As New ToolStripStatusLabel With {.Spring = True, .TextAlign = ContentAlignment.MiddleLeft}
         ''' <summary>False while a handler of the form is at work, so that no second one starts.</summary>
         Protected bEnableEvents As Boolean = True
 
         Public Sub New()
-            Dim statusBar As New Panel With {.Dock = DockStyle.Bottom, .Height = 31, .BorderStyle = BorderStyle.FixedSingle}
-            Dim formName As New Label With {.Dock = DockStyle.Left, .AutoSize = True, .TextAlign = ContentAlignment.MiddleLeft}
+            Dim formName As New ToolStripStatusLabel
             FormNameBarStaticItem.View = formName
-            statusBar.Controls.AddRange({ProgramMessage, formName})
+            Dim statusBar As New StatusStrip
+            statusBar.Items.AddRange({formName, ProgramMessage})
             Controls.AddRange({ClientPanel, statusBar, RibbonControl})
         End Sub
 

@@ -74,6 +74,16 @@ Friend Class Pantalla
         Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Controles(c)))
     End Function
 
+    ''' <summary>The buttons of the ribbon and the panes of the status bar.</summary>
+    Public Function Barras() As IEnumerable(Of ToolStripItem)
+        Return Controles(Form).OfType(Of ToolStrip)().SelectMany(Function(bar) bar.Items.Cast(Of ToolStripItem)())
+    End Function
+
+    ''' <summary>Presses "Guardar" on the ribbon.</summary>
+    Public Sub Guardar()
+        Barras().Single(Function(item) item.Text = "Guardar").PerformClick()
+    End Sub
+
     ''' <summary>Moves the focus from one field to another.</summary>
     Public Shared Sub Leave(from As Control, [to] As Control)
         from.Focus()

@@ -12,10 +12,8 @@ Public Class xINC100010Tests
     Public Sub J1_Start_ShowsTheScreen()
         Using p As New Pantalla
             Dim f = p.Open()
-            Dim shown = Pantalla.Controles(f).ToList()
             Assert.Equal("General", f.RibbonControl.TabPages(0).Text)
-            Assert.Contains(shown, Function(c) TypeOf c Is Button AndAlso c.Text = "Guardar")
-            Assert.Contains(shown, Function(c) TypeOf c Is Label AndAlso c.Text = "xINC100010")
+            Assert.Equal({"", "Guardar", "xINC100010"}, p.Barras().Select(Function(item) item.Text).OrderBy(Function(text) text))
             Assert.Equal("Configuración Espirit", f.GroupControl1.Text)
             Assert.Equal("Configuración Automática", f.LayoutControlGroup2.Text)
             Assert.Empty(p.Messages)
@@ -192,11 +190,11 @@ Public Class xINC100010Tests
             Dim f = p.Open()
             Pantalla.Pick(f.ComboBoxEditOrigin, "AUDITANET")
             f.ButtonEditIdProyect.Text = "1"
-            f.BarButtonItemSave.PerformClick()
+            p.Guardar()
             Dim saved = New CLS_InvertConfig_BAL().GetConfig()
             Assert.Equal(("AUDITANET", 1, "DETALLE", False), (saved.Origin, saved.IdProject, saved.TypeImport, saved.MoveFile))
             f.ButtonEditIdEspirit.Text = "9"
-            f.BarButtonItemSave.PerformClick()
+            p.Guardar()
             Assert.Equal({"Registro con éxito", "Registro con éxito"}, p.Messages)
             Assert.Equal(1, InvertNominaCore.DataAccess.Consulta("SELECT * FROM InvertConfig").Rows.Count)
             f.Close()
@@ -212,7 +210,7 @@ Public Class xINC100010Tests
             Pantalla.Pick(f.ComboBoxEditOrigin, "XML")
             f.ButtonEditIn.Text = p.Folder
             f.ButtonEditOut.Text = p.Folder
-            f.BarButtonItemSave.PerformClick()
+            p.Guardar()
             Dim saved = New CLS_InvertConfig_BAL().GetConfig()
             Assert.Equal(("XML", p.Folder, p.Folder, True, 0), (saved.Origin, saved.InputPath, saved.OutputPath, saved.MoveFile, saved.IdProject))
             Assert.Equal({"Registro con éxito"}, p.Messages)
@@ -233,7 +231,7 @@ Public Class xINC100010Tests
             If origin <> "" Then Pantalla.Pick(f.ComboBoxEditOrigin, origin)
             f.ButtonEditIdProyect.Text = project
             If input <> "" Then f.ButtonEditIn.Text = Path.Combine(p.Folder, input)
-            f.BarButtonItemSave.PerformClick()
+            p.Guardar()
             Assert.StartsWith(message, Assert.Single(p.Messages))
             Assert.Null(New CLS_InvertConfig_BAL().GetConfig())
         End Using
