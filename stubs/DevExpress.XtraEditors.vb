@@ -347,7 +347,7 @@ Namespace DevExpress.XtraEditors
         End Property
     End Class
 
-    ''' <summary>One radio button an item, laid out in Properties.Columns columns.</summary>
+    ''' <summary>One radio button an item, laid out in Properties.Columns columns; SelectedIndex is the checked one.</summary>
     Public Class RadioGroup
         Inherits BaseEdit
 
@@ -357,6 +357,8 @@ Namespace DevExpress.XtraEditors
             MyBase.New(New RepositoryItemRadioGroup)
             Properties.Items.Added = Sub(added)
                                          Controls.Add(added.Radio)
+                                         ' The editor's value starts empty, so an item whose value is empty starts selected.
+                                         If added.Value Is Nothing AndAlso SelectedIndex < 0 Then added.Radio.Checked = True
                                          PerformLayout()
                                      End Sub
         End Sub

@@ -190,16 +190,18 @@ Public Class xINC100010Tests
             Dim f = p.Open()
             Pantalla.Pick(f.ComboBoxEditOrigin, "AUDITANET")
             f.ButtonEditIdProyect.Text = "1"
+            f.CheckEditProcessAutomatic.Checked = True
             p.Guardar()
             Dim saved = New CLS_InvertConfig_BAL().GetConfig()
             Assert.Equal(("AUDITANET", 1, "DETALLE", False), (saved.Origin, saved.IdProject, saved.TypeImport, saved.MoveFile))
+            Assert.Equal((True, 0, Now.Year, "Resumen", f.ButtonEditPathComprobante.Text), (saved.ProcessAutomatic, saved.processMonth, saved.ProcessYear, saved.TypeSummary, saved.ComprobantePath))
             f.ButtonEditIdEspirit.Text = "9"
             p.Guardar()
             Assert.Equal({"Registro con éxito", "Registro con éxito"}, p.Messages)
             Assert.Equal(1, InvertNominaCore.DataAccess.Consulta("SELECT * FROM InvertConfig").Rows.Count)
             f.Close()
             f = p.Open()
-            Assert.Equal(("AUDITANET", "1", "9"), (f.ComboBoxEditOrigin.Text, f.ButtonEditIdProyect.Text, f.ButtonEditIdEspirit.Text))
+            Assert.Equal(("AUDITANET", "1", "9", True), (f.ComboBoxEditOrigin.Text, f.ButtonEditIdProyect.Text, f.ButtonEditIdEspirit.Text, f.CheckEditProcessAutomatic.Checked))
         End Using
     End Sub
 
