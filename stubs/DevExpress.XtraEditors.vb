@@ -226,7 +226,6 @@ Namespace DevExpress.XtraEditors
             MyBase.New(properties)
             properties.Buttons.Added = AddressOf AddButton
             AddHandler properties.Editor.DoubleClick, Sub(sender, e) OnDoubleClick(e)
-            AddHandler properties.Editor.TextChanged, Sub(sender, e) OnTextChanged(e)
         End Sub
 
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Content)>
