@@ -29,12 +29,8 @@ Namespace BusinessLayer
                  IdProject = @IdProject, ProcessAutomatic = @ProcessAutomatic, ProcessMonth = @processMonth, ProcessYear = @ProcessYear,
                  ComprobantePath = @ComprobantePath, TypeSummary = @TypeSummary, IdProyectoEspirit = @IdProyectoEspirit WHERE Id = @Id;
                  SELECT @Id;")
-            Using cn = Abrir(), cmd As New SqliteCommand(sql, cn)
-                For Each p In Campos
-                    cmd.Parameters.AddWithValue("@" & p.Name, If(p.GetValue(info), DBNull.Value))
-                Next
-                Return Convert.ToInt32(cmd.ExecuteScalar())
-            End Using
+            Dim parametros = Campos.Select(Function(p) New SqliteParameter("@" & p.Name, If(p.GetValue(info), DBNull.Value))).ToArray()
+            Return Convert.ToInt32(Consulta(sql, parametros).Rows(0)(0))
         End Function
     End Class
 End Namespace
