@@ -241,8 +241,8 @@ Public Class xINC100010
             If InvertConfigInfo IsNot Nothing Then
                 ComboBoxEditOrigin.SelectedText = InvertConfigInfo.Origin
                 ComboBoxEditTypeImport.SelectedText = InvertConfigInfo.TypeImport
-                RadioGroupMonth.SelectedIndex = If(Not String.IsNullOrEmpty(InvertConfigInfo.processMonth), If(InvertConfigInfo.processMonth = 0, 0, 1), 0)
                 ComboBoxEditYear.EditValue = InvertConfigInfo.ProcessYear
+                RadioGroupMonth.SelectedIndex = If(Not String.IsNullOrEmpty(InvertConfigInfo.processMonth), If(InvertConfigInfo.processMonth = 0, 0, 1), 0)
                 ' An empty summary type or "Resumen" selects index 0; anything else selects
                 ' "Detalle".
                 RadioGroupTypeSummary.SelectedIndex = If(Not String.IsNullOrEmpty(InvertConfigInfo.TypeSummary), If(InvertConfigInfo.TypeSummary = "Resumen", 0, 1), 0)
@@ -285,8 +285,8 @@ Public Class xINC100010
                 ' With no saved configuration, automatic import stays off until an origin is
                 ' chosen; choosing one enables it again.
                 CheckEditProcessAutomatic.Enabled = False
-                RadioGroupMonth.SelectedIndex = 0
                 ComboBoxEditYear.EditValue = Now.Year
+                RadioGroupMonth.SelectedIndex = 0
 
                 ButtonEditPathComprobante.Text = PathFile
             End If

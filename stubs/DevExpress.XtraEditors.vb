@@ -262,8 +262,8 @@ Namespace DevExpress.XtraEditors
     End Class
 
     ''' <summary>
-    ''' A drop-down list of Properties.Items. Picking an item (or clearing) raises SelectedIndexChanged and
-    ''' SelectedValueChanged and leaves the whole text selected; setting a value in code raises neither.
+    ''' A drop-down list of Properties.Items. A change of the chosen item, by a pick, a clear or code, raises
+    ''' SelectedIndexChanged and SelectedValueChanged and leaves the whole text selected.
     ''' </summary>
     Public Class ComboBoxEdit
         Inherits ButtonEdit
@@ -273,7 +273,7 @@ Namespace DevExpress.XtraEditors
 
         Public Sub New()
             MyBase.New(New RepositoryItemComboBox)
-            AddHandler Combo.SelectionChangeCommitted, Sub() OnChoice()
+            AddHandler Combo.SelectedIndexChanged, Sub() OnChoice()
         End Sub
 
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Content)>
@@ -327,7 +327,6 @@ Namespace DevExpress.XtraEditors
         Protected Overrides Sub ClearValue()
             Combo.SelectedIndex = -1
             Combo.Text = ""
-            OnChoice()
         End Sub
     End Class
 

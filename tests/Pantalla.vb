@@ -45,7 +45,6 @@ Friend Class Pantalla
     Public Shared Sub Pick(edit As ComboBoxEdit, item As String)
         Dim combo = edit.Controls.OfType(Of ComboBox)().Single()
         combo.SelectedIndex = combo.FindStringExact(item)
-        Raise(combo, "OnSelectionChangeCommitted")
     End Sub
 
     ''' <summary>Double-clicks the field of the editor.</summary>

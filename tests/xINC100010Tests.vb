@@ -201,7 +201,7 @@ Public Class xINC100010Tests
             Assert.Equal(1, InvertNominaCore.DataAccess.Consulta("SELECT * FROM InvertConfig").Rows.Count)
             f.Close()
             f = p.Open()
-            Assert.Equal(("AUDITANET", "1", "9", True), (f.ComboBoxEditOrigin.Text, f.ButtonEditIdProyect.Text, f.ButtonEditIdEspirit.Text, f.CheckEditProcessAutomatic.Checked))
+            Assert.Equal(("AUDITANET", "1", "9", True, 0), (f.ComboBoxEditOrigin.Text, f.ButtonEditIdProyect.Text, f.ButtonEditIdEspirit.Text, f.CheckEditProcessAutomatic.Checked, f.RadioGroupMonth.SelectedIndex))
         End Using
     End Sub
 
