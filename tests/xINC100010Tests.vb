@@ -3,13 +3,13 @@ Imports InvertNominaCore.BusinessLayer
 Imports InvertNominaCore.EntityObjects
 Imports Xunit
 
-''' <summary>One test a job of the screen (J1 to J12), then the rules that they rest on.</summary>
+''' <summary>One test a job of the screen, then the rules that they rest on.</summary>
 Public Class xINC100010Tests
     Private Const Proyectos = "INSERT INTO Proyecto VALUES (1, 'Uno'), (2, 'Dos');
                                INSERT INTO ProyectoSatelite VALUES (1, 'AUDITANET'), (2, 'GUARDATA');"
 
     <Fact>
-    Public Sub J1_Start_ShowsTheScreen()
+    Public Sub Start_ShowsTheScreen()
         Using p As New Pantalla
             Dim f = p.Open()
             Assert.Equal("General", f.RibbonControl.TabPages(0).Text)
@@ -21,7 +21,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J2_OpenWithNothingSaved_ShowsTheDefaults()
+    Public Sub OpenWithNothingSaved_ShowsTheDefaults()
         Using p As New Pantalla
             Dim f = p.Open()
             Assert.Equal(Enumerable.Range(0, 6).Select(Function(i) CObj(Now.Year - i)), f.ComboBoxEditYear.Properties.Items.Cast(Of Object)())
@@ -37,7 +37,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J3_OpenWithASavedConfiguration_ShowsWhatWasSaved()
+    Public Sub OpenWithASavedConfiguration_ShowsWhatWasSaved()
         Using p As New Pantalla
             Call New CLS_InvertConfig_BAL().Save(New CLS_InvertConfig_INFO With {
                 .Origin = "XML", .TypeImport = "CATALOGOS SAT", .MoveFile = True, .InputPath = p.Folder, .OutputPath = p.Folder,
@@ -55,7 +55,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J4_ChooseTheOrigin_EnablesItsFields()
+    Public Sub ChooseTheOrigin_EnablesItsFields()
         Using p As New Pantalla
             Dim f = p.Open()
             Pantalla.Pick(f.ComboBoxEditOrigin, "XML")
@@ -70,7 +70,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J5_PickAFolder_PutsTheChosenFolderInTheField()
+    Public Sub PickAFolder_PutsTheChosenFolderInTheField()
         Using p As New Pantalla
             Dim f = p.Open()
             Pantalla.Pick(f.ComboBoxEditOrigin, "XML")
@@ -92,7 +92,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J6_PickTheProject_PutsItsIdInTheField()
+    Public Sub PickTheProject_PutsItsIdInTheField()
         Using p As New Pantalla(Proyectos)
             Dim f = p.Open()
             Pantalla.Pick(f.ComboBoxEditOrigin, "AUDITANET")
@@ -108,7 +108,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J7_PickTheEspiritProject_PutsItsIdInTheField()
+    Public Sub PickTheEspiritProject_PutsItsIdInTheField()
         Using p As New Pantalla(Proyectos)
             Dim f = p.Open()
             p.Answers.Enqueue(Sub(d) Pantalla.Choose(d, 0))
@@ -121,7 +121,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J8_ToggleMoveXml_EnablesTheOutputFolderWhileChecked()
+    Public Sub ToggleMoveXml_EnablesTheOutputFolderWhileChecked()
         Using p As New Pantalla
             Dim f = p.Open()
             Pantalla.Pick(f.ComboBoxEditOrigin, "XML")
@@ -133,7 +133,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J9_ToggleAutomaticImport_EnablesItsFieldsAndCreatesTheVoucherFolder()
+    Public Sub ToggleAutomaticImport_EnablesItsFieldsAndCreatesTheVoucherFolder()
         Using p As New Pantalla
             Dim f = p.Open()
             If Directory.Exists(f.ButtonEditPathComprobante.Text) Then Directory.Delete(f.ButtonEditPathComprobante.Text)
@@ -152,7 +152,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J10_ChooseTheYear_OffersTheCurrentMonthOnlyForThisYear()
+    Public Sub ChooseTheYear_OffersTheCurrentMonthOnlyForThisYear()
         Using p As New Pantalla
             Dim f = p.Open()
             Pantalla.Pick(f.ComboBoxEditOrigin, "AUDITANET")
@@ -168,7 +168,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J11_LeaveAField_ChecksIt()
+    Public Sub LeaveAField_ChecksIt()
         Using p As New Pantalla(Proyectos)
             Dim f = p.Open()
             Pantalla.Pick(f.ComboBoxEditOrigin, "XML")
@@ -185,7 +185,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J12_Save_StoresTheConfigurationAndTheNextStartShowsIt()
+    Public Sub Save_StoresTheConfigurationAndTheNextStartShowsIt()
         Using p As New Pantalla(Proyectos)
             Dim f = p.Open()
             Pantalla.Pick(f.ComboBoxEditOrigin, "AUDITANET")
@@ -206,7 +206,7 @@ Public Class xINC100010Tests
     End Sub
 
     <Fact>
-    Public Sub J12_SaveXmlWithExistingFolders_StoresThem()
+    Public Sub SaveXmlWithExistingFolders_StoresThem()
         Using p As New Pantalla
             Dim f = p.Open()
             Pantalla.Pick(f.ComboBoxEditOrigin, "XML")
@@ -227,7 +227,7 @@ Public Class xINC100010Tests
     <InlineData("XML", "", "", "valida:La ruta de entrada esta vacia.")>
     <InlineData("XML", "", "no existe", "valida:La ruta de entrada esta no existe.")>
     <InlineData("XML", "", ".", "valida:La ruta de salida esta vacia.")>
-    Public Sub J12_SaveInvalidInput_ShowsWhyAndStoresNothing(origin As String, project As String, input As String, message As String)
+    Public Sub SaveInvalidInput_ShowsWhyAndStoresNothing(origin As String, project As String, input As String, message As String)
         Using p As New Pantalla(Proyectos)
             Dim f = p.Open()
             If origin <> "" Then Pantalla.Pick(f.ComboBoxEditOrigin, origin)
