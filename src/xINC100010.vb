@@ -368,7 +368,7 @@ Public Class xINC100010
                         Throw New Exception(" Ingrese un Proyecto.")
                     Else
                         Dim Satelites = New CLS_gMaestra_BAL
-                        Dim DTS As New DataTable
+                        Dim DTS As DataTable
                         Dim encontrado = False
                         DTS = Satelites.Satelites(Convert.ToInt32(ButtonEditIdProyect.Text))
                         For Each row In DTS.Rows
@@ -398,7 +398,6 @@ Public Class xINC100010
     ''' </summary>
     Public Sub ListYear()
         Try
-            Dim XYEARLIMIT As Integer() = New Integer(5) {}
             For i = 0 To 5
                 ComboBoxEditYear.Properties.Items.Add(Now.Year - i)
             Next
